@@ -1,0 +1,11 @@
+Imports SES
+Namespace Global.QUASATOR
+Public Class WebForm1
+    Inherits System.Web.UI.Page
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+    End Sub
+
+End Class
+End Namespace
