@@ -10,17 +10,18 @@ Public Class Global_asax
 
     Sub Application_Start(ByVal sender As Object, ByVal e As EventArgs)
         ' Se déclenche lorsque l'application est démarrée
-        Dim strDbServer As String = "sqlserveur.example"
-        strDbServer = "sqlserveur.example"
+        ' Serveur et identifiants (encodés par clsFonctions.f_Encode) viennent des appSettings du web.config.
+        Dim strDbServer As String = ConfigurationManager.AppSettings("DbServer")
+        strDbServer = ConfigurationManager.AppSettings("DbServer")
         ' c_clsSQL points at the Dalrimex catalog and c_clsSQL_SES at the SES catalog; both use
         ' the same server and decoded credentials.
-        c_clsSQL = New clsSQL(strDbServer, "Dalrimex", clsFonctions.f_Decode("ENCODED_DB_USER"), clsFonctions.f_Decode("ENCODED_DB_PASSWORD"))
-        c_clsSQL_SES = New clsSQL(strDbServer, "SES", clsFonctions.f_Decode("ENCODED_DB_USER"), clsFonctions.f_Decode("ENCODED_DB_PASSWORD"))
+        c_clsSQL = New clsSQL(strDbServer, "Dalrimex", clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbUser")), clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbPassword")))
+        c_clsSQL_SES = New clsSQL(strDbServer, "SES", clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbUser")), clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbPassword")))
 
         ' The same two catalogs are registered with clsGCN_CN and clsGCN_SES as full connection
         ' strings, each capped at 200 pooled connections.
-        clsGCN_CN.GCN_AffecterInformationsConnexion("Data source=" & strDbServer & ";Initial Catalog=Dalrimex;User ID=" & clsFonctions.f_Decode("ENCODED_DB_USER") & ";password=" & clsFonctions.f_Decode("ENCODED_DB_PASSWORD") & ";max pool size=200;", clsGCN_CN.GCN_TypeConnexion.Sql)
-        clsGCN_SES.GCN_AffecterInformationsConnexion("Data source=" & strDbServer & ";Initial Catalog=SES;User ID=" & clsFonctions.f_Decode("ENCODED_DB_USER") & ";password=" & clsFonctions.f_Decode("ENCODED_DB_PASSWORD") & ";max pool size=200;", clsGCN_SES.GCN_TypeConnexion.Sql)
+        clsGCN_CN.GCN_AffecterInformationsConnexion("Data source=" & strDbServer & ";Initial Catalog=Dalrimex;User ID=" & clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbUser")) & ";password=" & clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbPassword")) & ";max pool size=200;", clsGCN_CN.GCN_TypeConnexion.Sql)
+        clsGCN_SES.GCN_AffecterInformationsConnexion("Data source=" & strDbServer & ";Initial Catalog=SES;User ID=" & clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbUser")) & ";password=" & clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbPassword")) & ";max pool size=200;", clsGCN_SES.GCN_TypeConnexion.Sql)
 
     End Sub
 
@@ -48,7 +49,7 @@ Public Class Global_asax
         If TypeOf objErreur Is HttpUnhandledException Then
             If objErreur.InnerException IsNot Nothing Then
                 objErreur = New Exception(objErreur.InnerException.Message)
-                Server.Transfer("~/Errors/error.aspx?handler=Application%20:%20" & Request.Url.AbsolutePath, True)
+                Server.Transfer("~/Errors/error.aspx?handler=Application%20%3A%20" & Request.Url.AbsolutePath, True)
             End If
         End If
     End Sub

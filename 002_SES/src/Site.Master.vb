@@ -46,7 +46,7 @@ Partial Public Class Site
             If menu.selectedMenu = clsSessionSES.menuSES.Rapport Or menu.selectedMenu = clsSessionSES.menuSES.Administrateur Then
                 WebExplorerBar1.Groups(menu.selectedMenu).Expanded = True
                 WebExplorerBar1.Groups(menu.selectedMenu).Selected = False
-                WebExplorerBar1.Groups(menu.selectedMenu).Items(menu.selectedMenuRapport).Selected = True
+                WebExplorerBar1.Groups(menu.selectedMenu).Items(If(menu.selectedMenu = clsSessionSES.menuSES.Rapport, CInt(menu.selectedMenuRapport), CInt(menu.selectedMenuAdministrateur))).Selected = True
             Else
                 WebExplorerBar1.Groups(menu.selectedMenu).Selected = True
             End If

@@ -94,8 +94,8 @@ Public Class agent
                             Debug.Print(String.Format("Redirect to {0}", urlLoginReturn))
                             Response.Redirect(urlLoginReturn, False)
                         Else
-                            Debug.Print(String.Format("Redirect to {0}", "https://sso.company.example/oups.aspx"))
-                            Response.Redirect("https://sso.company.example/oups.aspx", False)
+                            Debug.Print(String.Format("Redirect to {0}", SsoUrl & "/oups.aspx"))
+                            Response.Redirect(SsoUrl & "/oups.aspx", False)
                         End If
 
                     Else
@@ -118,7 +118,7 @@ Public Class agent
         data.Add("session", JsonConvert.SerializeObject(ssoSession))
         Using client As New WebClient
 
-            Dim responseBytes As Byte() = client.UploadValues("https://sso.company.example/checkSession.aspx", "POST", data)
+            Dim responseBytes As Byte() = client.UploadValues(SsoUrl & "/checkSession.aspx", "POST", data)
             Dim result As String = New UTF8Encoding().GetString(responseBytes)
             Dim validationResponse As SSOModel.models.SSOResponse = JsonConvert.DeserializeObject(Of SSOModel.models.SSOResponse)(result)
             If validationResponse Is Nothing Then Return "ERROR"
@@ -152,7 +152,7 @@ Public Class agent
         Response.Cookies.Add(cookie2)
 
         ' Redirect user back to the login page.
-        Response.Redirect("https://sso.company.example/login.aspx", False)
+        Response.Redirect(SsoUrl & "/login.aspx", False)
     End Sub
 
     Private Function GenerateSessionCookie(ByVal username As String, ByVal sessionUID As String, ByVal timestamp As String) As HttpCookie
@@ -179,12 +179,19 @@ Public Class agent
     End Function
 
     Public Shared Function GetSSOLoginURL(Optional params As String = Nothing) As String
-        Dim url As String = "https://sso.company.example/login.aspx"
+        Dim url As String = SsoUrl & "/login.aspx"
         If params IsNot Nothing AndAlso params.Length > 0 Then
             url &= String.Format("?{0}", params)
         End If
         Return url
     End Function
+
+    ' Address of the SSO server, from the web.config appSetting "SsoUrl" (no trailing slash).
+    Private Shared ReadOnly Property SsoUrl() As String
+        Get
+            Return ConfigurationManager.AppSettings("SsoUrl").TrimEnd("/"c)
+        End Get
+    End Property
 
     Private ReadOnly Property GetFullURL() As String
         Get

@@ -271,12 +271,12 @@ Public Class clsHeure
         ' "HH:MM".
         If tmp_Heure_2 >= "00:00" And tmp_Heure_2 <= "04:00" Then
             tmp_Heure_Period = CType(tmp_Date.AddDays(-1).Date & " " & tmp_Heure_1, DateTime)
-            tmp_Difference = DateDiff(DateInterval.Minute, tmp_Heure_Period, tmp_Date.Date & " " & tmp_Heure_2)
+            tmp_Difference = DateDiff(DateInterval.Minute, tmp_Heure_Period, CDate(tmp_Date.Date & " " & tmp_Heure_2))
             tmp_Heure = clsMath.f_arrondir((tmp_Difference / 60), 2)
         Else
             ' Both strings become times on the same day, and an end before the start gives a
             ' negative result. "08:00" to "12:20" is 260 minutes, which gives 4.33.
-            tmp_Difference = DateDiff(DateInterval.Minute, tmp_Heure_1, tmp_Heure_2)
+            tmp_Difference = DateDiff(DateInterval.Minute, CDate(tmp_Heure_1), CDate(tmp_Heure_2))
             tmp_Heure = clsMath.f_arrondir((tmp_Difference / 60), 2)
         End If
 

@@ -52,7 +52,7 @@ Public Class discipline
 
         Call c_clsSQL_SES.Fill_RO(str_Sql, objDS, "Discipline")
         Dim dataid1(0) As DataColumn
-        dataid1(0) = objDS.Tables("Discipline").Columns("disciplineID")
+        dataid1(0) = objDS.Tables("Discipline").Columns("id")
         objDS.Tables("Discipline").PrimaryKey = dataid1
 
         ''SousDiscipline
@@ -75,7 +75,7 @@ Public Class discipline
 
         Call c_clsSQL_SES.Fill_RO(str_Sql, objDS, "SousDiscipline")
         Dim dataid2(0) As DataColumn
-        dataid2(0) = objDS.Tables("SousDiscipline").Columns("sousdisciplineID")
+        dataid2(0) = objDS.Tables("SousDiscipline").Columns("id")
         objDS.Tables("SousDiscipline").PrimaryKey = dataid2
 
         'Relations
@@ -117,6 +117,7 @@ Public Class discipline
     End Sub
 
     Protected Sub btnRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRefresh.Click
-
+        Session.Remove("DataSESDiscipline")
+        Call bindGrid()
     End Sub
 End Class

@@ -32,4 +32,23 @@ Public Class disciplineEdit
     End Sub
 
 
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Response.Expires = -1
+        lblID.Value = Request.QueryString("id")
+        lblParentID.Value = Request.QueryString("parentid")
+        If lblID.Value = "" Then lblID.Value = "0"
+        If lblParentID.Value = "" Then lblParentID.Value = "0"
+        If Not Page.IsPostBack Then
+            Charger(CInt(lblID.Value), 0, CInt(lblParentID.Value))
+        End If
+    End Sub
+
+    Protected Sub btnEnregistrer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEnregistrer.Click
+        oWBS = sqlWBS.loadDataClass(CInt(lblID.Value), 0, CInt(lblParentID.Value))
+        oWBS.Code = txtCode.Text
+        oWBS.Nom = txtNom.Text
+        Sauvegarder()
+        ScriptManager.RegisterClientScriptBlock(UpdatePanelMain, Me.GetType(), "ButtonCloseClickScript", "<script type=""text/javascript"">closeFormTiny();</script>", False)
+    End Sub
+
 End Class

@@ -200,7 +200,7 @@ Public Class heureGarledor
         Dim exc As Exception = Server.GetLastError
 
         ' Permet de rediriger vers une page d'erreur et envoie un courriel a l'administrateur decrivant l'erreur
-        Server.Transfer("~/Errors/error.aspx?handler=Page%20:%20" & System.Web.HttpContext.Current.Request.Url.AbsolutePath, True)
+        Server.Transfer("~/Errors/error.aspx?handler=Page%20%3A%20" & System.Web.HttpContext.Current.Request.Url.AbsolutePath, True)
     End Sub
 #End Region
 

@@ -256,7 +256,7 @@ Public Class paramGarledor
         objErr = Server.GetLastError()
         ' True keeps the form and query string for the error page; the handler argument carries
         ' the failing page's path.
-        Server.Transfer("~/Errors/error.aspx?handler=Page%20:%20" & System.Web.HttpContext.Current.Request.Url.AbsolutePath, True)
+        Server.Transfer("~/Errors/error.aspx?handler=Page%20%3A%20" & System.Web.HttpContext.Current.Request.Url.AbsolutePath, True)
     End Sub
 
     Protected Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click

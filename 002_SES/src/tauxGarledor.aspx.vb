@@ -79,7 +79,7 @@ Public Class tauxGarledor : Inherits clsPageCYLAVEL
 
     Private Sub Page_Error(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Error
         Dim ex As Exception = Server.GetLastError()
-        Server.Transfer("~/Errors/error.aspx?handler=Page%20:%20" & System.Web.HttpContext.Current.Request.Url.AbsolutePath, True)
+        Server.Transfer("~/Errors/error.aspx?handler=Page%20%3A%20" & System.Web.HttpContext.Current.Request.Url.AbsolutePath, True)
 
     End Sub
 

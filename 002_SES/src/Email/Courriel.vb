@@ -106,6 +106,31 @@ Public Class Courriel
     End Function
 
     Private Shared Sub logCourrielToDatabase(adresseSource As String, adresseDestination As String, adresseCC As String, msgEnvoyer As Boolean, msgSujet As String, msgBody As String, msgErreur As String)
+        ' Journal de chaque envoi, réussi ou non, dans le catalogue SES (SES.SES_Courriel). Appelé
+        ' entre autres par la page d'erreur : un échec du journal est noté dans ErrorLog.txt et
+        ' n'est jamais relancé, pour ne pas faire échouer l'envoi ni la page.
+        Try
+            Dim strSQL As String = "INSERT INTO SES.SES_Courriel "
+            strSQL &= "(adresseSource, adresseDestination, adresseCC, msgEnvoyer, msgSujet, msgBody, msgErreur, CreatedDate) "
+            strSQL &= "VALUES "
+            strSQL &= "(@adresseSource, @adresseDestination, @adresseCC, @msgEnvoyer, @msgSujet, @msgBody, @msgErreur, @CreatedDate)"
+
+            ' Une valeur Nothing n'envoie aucun paramètre : DBNull.Value la remplace.
+            c_clsSQL_SES.Command_Execute(strSQL,
+                                         ParamSQL("@adresseSource", If(CObj(adresseSource), DBNull.Value)),
+                                         ParamSQL("@adresseDestination", If(CObj(adresseDestination), DBNull.Value)),
+                                         ParamSQL("@adresseCC", If(CObj(adresseCC), DBNull.Value)),
+                                         ParamSQL("@msgEnvoyer", msgEnvoyer),
+                                         ParamSQL("@msgSujet", If(CObj(msgSujet), DBNull.Value)),
+                                         ParamSQL("@msgBody", If(CObj(msgBody), DBNull.Value)),
+                                         ParamSQL("@msgErreur", If(CObj(msgErreur), DBNull.Value)),
+                                         ParamSQL("@CreatedDate", Now))
+        Catch ex As Exception
+            Try
+                ExceptionUtility.LogException(ex, "Email.Courriel.logCourrielToDatabase")
+            Catch
+            End Try
+        End Try
     End Sub
 
 End Class

@@ -1,6 +1,6 @@
 Imports SES
 Imports System.Web.Services
-Imports QUASATOR.QUASATOR
+Imports SES.SES
 Imports System.Web.UI.WebControls
 Imports System.Web
 Imports System.Web.UI
@@ -13,7 +13,7 @@ Public Class wbsEdit
     Inherits clsPageCYLAVEL
 
     Private objDS As New DataSet
-    Private oWBS As QUASATOR.objWBS
+    Private oWBS As objWBS
 
     Public Sub Charger(ByVal idValue As Integer, ByVal enIdValue As Integer, ByVal parentIdValue As Integer)
         '-----------------------------------------

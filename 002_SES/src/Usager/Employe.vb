@@ -530,7 +530,7 @@ Public Class Employe
         Dim returnValue As New ArrayList()
 
         Try
-            Dim ldapDomain As String = "LDAP://fenmetra.com"
+            Dim ldapDomain As String = System.Configuration.ConfigurationManager.AppSettings("LdapPath")
             Dim directoryEntry As New System.DirectoryServices.DirectoryEntry(ldapDomain)
             Dim directorySearcher As DirectoryServices.DirectorySearcher = New DirectoryServices.DirectorySearcher(directoryEntry)
             directorySearcher.Filter = "(SAMAccountName=" & userName & ")"

@@ -1,0 +1,1 @@
+<%@ Application Inherits="SES.Global_asax" CodeBehind="Global.asax.vb" %>
