@@ -149,6 +149,7 @@ Public Class agent
         'clear SSO cookie 
         Dim cookie2 As New HttpCookie("SSOAgent.Authentication", "")
         cookie2.Expires = DateTime.Now.AddYears(-1)
+        cookie2.Domain = "company.example"
         Response.Cookies.Add(cookie2)
 
         ' Redirect user back to the login page.

@@ -9,6 +9,11 @@ Public Class DataTests
     Private Shared started As Boolean = False
 
     Public Sub New()
+        StartApplication()
+    End Sub
+
+    ' Démarre l'application dans le processus des tests, une fois, avec les réglages d'App.config.
+    Friend Shared Sub StartApplication()
         If Not started Then
             Call New Global_asax().Application_Start(Nothing, EventArgs.Empty)
             started = True

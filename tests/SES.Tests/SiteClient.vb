@@ -1,4 +1,3 @@
-Imports System.Collections.Specialized
 Imports System.IO
 Imports System.Net
 Imports System.Text
@@ -25,44 +24,49 @@ Public Class SiteClient
         Return Send(CType(WebRequest.Create(New Uri(New Uri(Site), url)), HttpWebRequest), Nothing)
     End Function
 
-    ' Reposte le dernier formulaire rendu : champs cachés, textes, cases cochées et listes,
-    ' modifiés par changes (une valeur Nothing retire le champ).
-    Public Function PostBack(changes As IDictionary(Of String, String)) As String
-        Dim fields As New NameValueCollection()
+    ' Reposte le dernier formulaire rendu (champs cachés, textes, cases cochées, listes) avec les
+    ' changements "id=valeur" ; id est la fin du nom du champ (ex. "btnSave", "grid$sel"), et un id
+    ' répété coche plusieurs cases.
+    Public Function PostBack(ParamArray changes() As String) As String
+        Dim fields As New List(Of KeyValuePair(Of String, String))
         For Each m As Match In Regex.Matches(LastHtml, "<input\b[^>]*>", RegexOptions.IgnoreCase)
             Dim tag = m.Value
             Dim name = Attr(tag, "name"), type = If(Attr(tag, "type"), "text").ToLower()
             If name Is Nothing OrElse type = "submit" OrElse type = "button" OrElse type = "image" Then Continue For
             If (type = "checkbox" OrElse type = "radio") AndAlso Not Regex.IsMatch(tag, "\schecked\b", RegexOptions.IgnoreCase) Then Continue For
-            fields(name) = WebUtility.HtmlDecode(If(Attr(tag, "value"), If(type = "checkbox", "on", "")))
+            fields.Add(New KeyValuePair(Of String, String)(name, WebUtility.HtmlDecode(If(Attr(tag, "value"), "on"))))
         Next
         For Each m As Match In Regex.Matches(LastHtml, "<select\b[^>]*>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim opt = Regex.Match(m.Groups(1).Value, "<option\b[^>]*selected[^>]*>", RegexOptions.IgnoreCase)
             If Not opt.Success Then opt = Regex.Match(m.Groups(1).Value, "<option\b[^>]*>", RegexOptions.IgnoreCase)
-            If opt.Success Then fields(Attr(m.Value, "name")) = WebUtility.HtmlDecode(Attr(opt.Value, "value"))
+            If opt.Success Then fields.Add(New KeyValuePair(Of String, String)(Attr(m.Value, "name"), WebUtility.HtmlDecode(Attr(opt.Value, "value"))))
         Next
         For Each m As Match In Regex.Matches(LastHtml, "<textarea\b[^>]*>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-            fields(Attr(m.Value, "name")) = WebUtility.HtmlDecode(m.Groups(1).Value)
+            fields.Add(New KeyValuePair(Of String, String)(Attr(m.Value, "name"), WebUtility.HtmlDecode(m.Groups(1).Value).TrimStart(ChrW(13), ChrW(10))))
         Next
-        For Each kv In changes
-            If kv.Value Is Nothing Then fields.Remove(kv.Key) Else fields(kv.Key) = kv.Value
-        Next
+        Dim pairs = changes.Select(Function(c) New KeyValuePair(Of String, String)(FieldName(c.Substring(0, c.IndexOf("="c))), c.Substring(c.IndexOf("="c) + 1))).ToList()
+        fields.RemoveAll(Function(f) pairs.Any(Function(p) p.Key = f.Key))
+        fields.AddRange(pairs)
+        Dim body = String.Join("&", fields.Select(Function(f) Uri.EscapeDataString(f.Key) & "=" & Uri.EscapeDataString(f.Value)))
         Dim action = Attr(Regex.Match(LastHtml, "<form\b[^>]*>", RegexOptions.IgnoreCase).Value, "action")
-        Dim body As New StringBuilder()
-        For Each key As String In fields.AllKeys
-            body.Append(If(body.Length > 0, "&", "")).Append(Uri.EscapeDataString(key)).Append("=").Append(Uri.EscapeDataString(fields(key)))
-        Next
         Dim request = CType(WebRequest.Create(New Uri(LastUrl, WebUtility.HtmlDecode(action))), HttpWebRequest)
         request.Method = "POST"
         request.ContentType = "application/x-www-form-urlencoded"
-        Return Send(request, Encoding.UTF8.GetBytes(body.ToString()))
+        Return Send(request, Encoding.UTF8.GetBytes(body))
     End Function
 
-    ' Le nom d'un contrôle rendu dont l'identifiant se termine par id (ex. "btnSave").
-    Public Function NameOf_(id As String) As String
-        Dim m = Regex.Match(LastHtml, "name=""([^""]*\$" & id & "|" & id & ")""")
+    ' Le nom complet, dans la dernière page, du champ dont le nom finit par id.
+    Public Function FieldName(id As String) As String
+        If id.StartsWith("__") Then Return id
+        Dim m = Regex.Match(LastHtml, "name=""([^""]*\$)?" & Regex.Escape(id) & """")
         Assert.True(m.Success, "Champ absent : " & id)
-        Return m.Groups(1).Value
+        Return m.Groups(1).Value & id
+    End Function
+
+    ' La valeur rendue du champ dont le nom finit par id.
+    Public Function FieldValue(id As String) As String
+        Dim tag = Regex.Match(LastHtml, "<input\b[^>]*name=""" & Regex.Escape(FieldName(id)) & """[^>]*>").Value
+        Return WebUtility.HtmlDecode(Attr(tag, "value"))
     End Function
 
     Private Function Send(request As HttpWebRequest, body As Byte()) As String
