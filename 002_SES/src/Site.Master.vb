@@ -8,13 +8,7 @@ Partial Public Class Site
     Private _UserCYLAVEL As Usager.Employe
     Public ReadOnly Property UserCYLAVEL() As Usager.Employe
         Get
-            If (_UserCYLAVEL Is Nothing) Then
-                _UserCYLAVEL = CType(Session("USERCWP"), Usager.Employe)
-                If _UserCYLAVEL Is Nothing AndAlso IsNothing(Session("USERNAME")) = False Then
-                    _UserCYLAVEL = Usager.Employe.fillData(Session("USERNAME").ToString)
-                    Me.Session.Add("USERCWP", _UserCYLAVEL)
-                End If
-            End If
+            If (_UserCYLAVEL Is Nothing) Then _UserCYLAVEL = clsPageCYLAVEL.getUserCYLAVEL(Session)
             Return _UserCYLAVEL
         End Get
     End Property

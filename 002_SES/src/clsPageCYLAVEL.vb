@@ -8,15 +8,22 @@ Public Class clsPageCYLAVEL
 
     Public ReadOnly Property UserCYLAVEL() As Usager.Employe
         Get
-            If (_UserCYLAVEL Is Nothing) Then
-                _UserCYLAVEL = CType(Session("USERCWP"), Usager.Employe)
-                If _UserCYLAVEL Is Nothing AndAlso IsNothing(Session("USERNAME")) = False Then
-                    _UserCYLAVEL = Usager.Employe.fillData(Session("USERNAME").ToString)
-                    Me.Session.Add("USERCWP", _UserCYLAVEL)
-                End If
-            End If
+            If (_UserCYLAVEL Is Nothing) Then _UserCYLAVEL = getUserCYLAVEL(Session)
             Return _UserCYLAVEL
         End Get
     End Property
+
+    ''' <summary>
+    ''' L'employé gardé en session sous USERCWP, sinon lu pour USERNAME et gardé ; Site.UserCYLAVEL
+    ''' le lit aussi.
+    ''' </summary>
+    Public Shared Function getUserCYLAVEL(ByVal session As HttpSessionState) As Usager.Employe
+        Dim user As Usager.Employe = CType(session("USERCWP"), Usager.Employe)
+        If user Is Nothing AndAlso IsNothing(session("USERNAME")) = False Then
+            user = Usager.Employe.fillData(session("USERNAME").ToString)
+            session.Add("USERCWP", user)
+        End If
+        Return user
+    End Function
 
 End Class

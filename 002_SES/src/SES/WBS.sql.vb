@@ -225,30 +225,14 @@ Public Class sqlWBS
     Public Shared Function isWbsWithChild(id As Integer) As Boolean
 
         Dim strSQL As String = ""
-        Dim rd As IDataReader = Nothing
-        Dim cmd As SqlCommand = Nothing
-        Dim returnValue As Boolean = False
 
         If id = 0 Then Return False
 
         Try
             strSQL = "SELECT count(id) AS total FROM SES.SES_WBS WHERE ref_parent_id=@id AND DeletedDate IS NULL"
-            cmd = New SqlCommand(strSQL, clsGCN_SES.GCN_ObtenirConnexion)
-            cmd.Parameters.AddWithValue("@id", id)
-            rd = cmd.ExecuteReader(CommandBehavior.SingleRow)
-            If rd.Read() Then
-                If CInt(rd.Item("total")) <> 0 Then
-                    returnValue = True
-                End If
-            End If
-            rd.Close()
-
-            Return returnValue
+            Return c_clsSQL_SES.Command_ExecuteReturn(strSQL, ParamSQL("@id", id)) <> 0
         Catch ex As Exception
             Throw New Exception("SES.sqlWBS.isWbsWithChild() :: " & ex.Message)
-        Finally
-            If rd IsNot Nothing Then rd.Dispose()
-            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
 
     End Function
@@ -260,29 +244,12 @@ Public Class sqlWBS
     Public Shared Function isWbsWithHour(enID As Integer, id As Integer) As Boolean
 
         Dim strSQL As String = ""
-        Dim rd As IDataReader = Nothing
-        Dim cmd As SqlCommand = Nothing
-        Dim returnValue As Boolean = False
 
         Try
             strSQL = "SELECT count(id) AS total FROM SES.SES_Heure WHERE ref_WBS_id=@id AND ref_Entete_id=@enID AND heures<>0 AND DeletedDate IS NULL"
-            cmd = New SqlCommand(strSQL, clsGCN_SES.GCN_ObtenirConnexion)
-            cmd.Parameters.AddWithValue("@id", id)
-            cmd.Parameters.AddWithValue("@enID", enID)
-            rd = cmd.ExecuteReader(CommandBehavior.SingleRow)
-            If rd.Read() Then
-                If CInt(rd.Item("total")) <> 0 Then
-                    returnValue = True
-                End If
-            End If
-            rd.Close()
-
-            Return returnValue
+            Return c_clsSQL_SES.Command_ExecuteReturn(strSQL, ParamSQL("@id", id), ParamSQL("@enID", enID)) <> 0
         Catch ex As Exception
             Throw New Exception("SES.sqlWBS.isWbsWithHour() :: " & ex.Message)
-        Finally
-            If rd IsNot Nothing Then rd.Dispose()
-            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
 
     End Function
