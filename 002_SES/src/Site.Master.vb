@@ -14,11 +14,11 @@ Partial Public Class Site
     End Property
     Sub setAssignePasswordInfo()
         If Me.UserCYLAVEL.loginExpireJours <= 1 Then
-            Me.lblPassword.Text = String.Format("Votre mot de passe expire dans  <FONT SIZE='2' COLOR='red' > <b>{0} jour</b> </FONT> ({1})", Me.UserCYLAVEL.loginExpireJours.ToString, Me.UserCYLAVEL.loginExpireDate.ToString("yyyy-MM-dd hh:mm"))
+            Me.lblPassword.Text = String.Format("Votre mot de passe expire dans  <FONT SIZE='2' COLOR='red' > <b>{0} jour</b> </FONT> ({1})", Me.UserCYLAVEL.loginExpireJours.ToString, Me.UserCYLAVEL.loginExpireDate.ToString("yyyy-MM-dd HH:mm"))
         ElseIf Me.UserCYLAVEL.loginExpireJours <= 7 Then
-            Me.lblPassword.Text = String.Format("Votre mot de passe expire dans  <FONT SIZE='2' COLOR='red' > <b>{0} jours</b> </FONT> ({1})", Me.UserCYLAVEL.loginExpireJours.ToString, Me.UserCYLAVEL.loginExpireDate.ToString("yyyy-MM-dd hh:mm"))
+            Me.lblPassword.Text = String.Format("Votre mot de passe expire dans  <FONT SIZE='2' COLOR='red' > <b>{0} jours</b> </FONT> ({1})", Me.UserCYLAVEL.loginExpireJours.ToString, Me.UserCYLAVEL.loginExpireDate.ToString("yyyy-MM-dd HH:mm"))
         Else
-            Me.lblPassword.Text = String.Format("Votre mot de passe expire dans <FONT SIZE='2' COLOR='white' > <b>{0} jours</b> </FONT> ({1})", Me.UserCYLAVEL.loginExpireJours.ToString, Me.UserCYLAVEL.loginExpireDate.ToString("yyyy-MM-dd hh:mm"))
+            Me.lblPassword.Text = String.Format("Votre mot de passe expire dans <FONT SIZE='2' COLOR='white' > <b>{0} jours</b> </FONT> ({1})", Me.UserCYLAVEL.loginExpireJours.ToString, Me.UserCYLAVEL.loginExpireDate.ToString("yyyy-MM-dd HH:mm"))
         End If
 
     End Sub

@@ -39,19 +39,19 @@ Public Class _error
 
         ' We'll use the placeholder in the markup to show information about the error, but
         ' only if the user is a local user -- we don't want someone on the internet to gain
-        ' information about our internal workings just by causing an error
-        If (Request.IsLocal) Then
-            lblExMsg.Text = lastError.Message
-            lblExPage.Text = handler
+        ' information about our internal workings just by causing an error. The labels are
+        ' always filled, because the mail to the developers is built from them.
+        pnlMain.Visible = Request.IsLocal
+        lblExMsg.Text = lastError.Message
+        lblExPage.Text = handler
 
-            If (lastError.InnerException IsNot Nothing) Then
-                lblExMsgDetail.Text = lastError.GetType().ToString() + "<br/>" + lastError.InnerException.Message
-                lbExMsgInnerTrace.Text = lastError.InnerException.StackTrace
-            Else
-                lblExMsgDetail.Text = lastError.GetType().ToString()
-                If (lastError.StackTrace IsNot Nothing) Then
-                    lbExMsgInnerTrace.Text = lastError.StackTrace.ToString().TrimStart()
-                End If
+        If (lastError.InnerException IsNot Nothing) Then
+            lblExMsgDetail.Text = lastError.GetType().ToString() + "<br/>" + lastError.InnerException.Message
+            lbExMsgInnerTrace.Text = lastError.InnerException.StackTrace
+        Else
+            lblExMsgDetail.Text = lastError.GetType().ToString()
+            If (lastError.StackTrace IsNot Nothing) Then
+                lbExMsgInnerTrace.Text = lastError.StackTrace.ToString().TrimStart()
             End If
         End If
 
@@ -77,12 +77,8 @@ Public Class _error
                                        Email.clsModele_Message.Erreur(app, UserCYLAVEL.FullName, lblExPage.Text, lblExMsg.Text, lblExMsgDetail.Text, lbExMsgInnerTrace.Text))
             End If
         Catch ex As Exception
-            Email.Courriel.Envoyer(System.Configuration.ConfigurationManager.AppSettings.Item("ServeurMailSmtp"), _
-                                       UserCYLAVEL.Courriel, _
-                                       "developpement.bug@entreprise.example", _
-                                       sujet, _
-                                       Email.clsModele_Message.Erreur(app, UserCYLAVEL.FullName, lblExPage.Text, lblExMsg.Text, lblExMsgDetail.Text, lbExMsgInnerTrace.Text))
-            lh.LogErreur(Server.GetLastError)
+            ' The same send would fail again, so the mail is not retried; the failure is logged.
+            lh.LogErreur(ex)
         End Try
 
         ' Clear the error from the server

@@ -67,7 +67,7 @@ Public Class clsDate
         ferier_date(2) = getFeteReine(theYear)
         ferier_date(3) = getFetePremierJourOuvrable(DateSerial(theYear, 6, 24))
         ferier_date(4) = getFetePremierJourOuvrable(DateSerial(theYear, 7, 1))
-        ferier_date(5) = getLundi(theYear, 2, 1) 'pas sur
+        ferier_date(5) = getLundi(theYear, 9, 1)
         ferier_date(6) = getLundi(theYear, 10, 2)
         ferier_date(7) = DateSerial(theYear, 12, 25)
 
@@ -180,7 +180,11 @@ Public Class clsDate
 	Public Shared Function getWeekNumberOfMonth(ByVal dateValue As Date, ByVal culture As CultureInfo) As Integer
 		Dim weekCount As Integer = getWeekNumber(dateValue, culture)
 		Dim minMonthDate As New Date(dateValue.Year, dateValue.Month, 1)
-		Return weekCount - getWeekNumber(minMonthDate, culture) + 1
+		' Le 1er janvier peut tomber dans la semaine 52 ou 53 de l'année précédente : le mois
+		' commence alors à la semaine 0.
+		Dim minMonthWeek As Integer = getWeekNumber(minMonthDate, culture)
+		If minMonthWeek > weekCount Then minMonthWeek = 0
+		Return weekCount - minMonthWeek + 1
 	End Function
 
 	''' <summary>

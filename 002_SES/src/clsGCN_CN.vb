@@ -17,13 +17,15 @@ Public Class clsGCN_CN
     Public Shared Function GCN_ObtenirConnexion() As IDbConnection
         Dim conn As IDbConnection
 
-        If _Connections.Contains(Thread.CurrentThread) Then
-            conn = CType(_Connections(Thread.CurrentThread), IDbConnection)
-        Else
-            conn = GCN_ObtenirNouvelleConnexion()
-            conn.ConnectionString = _StrConnexion
-            _Connections.Add(Thread.CurrentThread, conn)
-        End If
+        SyncLock _Connections
+            If _Connections.Contains(Thread.CurrentThread) Then
+                conn = CType(_Connections(Thread.CurrentThread), IDbConnection)
+            Else
+                conn = GCN_ObtenirNouvelleConnexion()
+                conn.ConnectionString = _StrConnexion
+                _Connections.Add(Thread.CurrentThread, conn)
+            End If
+        End SyncLock
 
         If conn.State = ConnectionState.Closed Then
             conn.Open()
@@ -36,7 +38,9 @@ Public Class clsGCN_CN
         If _Connections.Contains(Thread.CurrentThread) Then
             Dim conn As IDbConnection = CType(_Connections(Thread.CurrentThread), IDbConnection)
             conn.Close()
-            _Connections.Clear()
+            SyncLock _Connections
+                _Connections.Remove(Thread.CurrentThread)
+            End SyncLock
         End If
     End Sub
 

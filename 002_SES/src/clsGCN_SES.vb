@@ -15,13 +15,15 @@ Public Class clsGCN_SES
     Public Shared Function GCN_ObtenirConnexion() As IDbConnection
         Dim conn As IDbConnection
 
-        If _Connections.Contains(Threading.Thread.CurrentThread) Then
-            conn = CType(_Connections(Threading.Thread.CurrentThread), IDbConnection)
-        Else
-            conn = GCN_ObtenirNouvelleConnexion()
-            conn.ConnectionString = _StrConnexion
-            _Connections.Add(Threading.Thread.CurrentThread, conn)
-        End If
+        SyncLock _Connections
+            If _Connections.Contains(Threading.Thread.CurrentThread) Then
+                conn = CType(_Connections(Threading.Thread.CurrentThread), IDbConnection)
+            Else
+                conn = GCN_ObtenirNouvelleConnexion()
+                conn.ConnectionString = _StrConnexion
+                _Connections.Add(Threading.Thread.CurrentThread, conn)
+            End If
+        End SyncLock
 
         If conn.State = ConnectionState.Closed Then
             conn.Open()
@@ -34,7 +36,9 @@ Public Class clsGCN_SES
         If _Connections.Contains(Threading.Thread.CurrentThread) Then
             Dim conn As IDbConnection = CType(_Connections(Threading.Thread.CurrentThread), IDbConnection)
             conn.Close()
-            _Connections.Clear()
+            SyncLock _Connections
+                _Connections.Remove(Threading.Thread.CurrentThread)
+            End SyncLock
         End If
     End Sub
 

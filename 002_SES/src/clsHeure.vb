@@ -24,10 +24,11 @@ Public Class clsHeure
                     new_Minute_String = "30"
                 Case 38 To 52
                     new_Minute_String = "45"
-                ' This carries into the next hour and pads it back to two digits.
+                ' This carries into the next hour, wraps 24 to midnight and pads it back to two
+                ' digits.
                 Case 53 To 59
                     new_Minute_String = "00"
-                    Heure += 1
+                    Heure = (Heure + 1) Mod 24
                     If Heure.ToString().Length = 1 Then
                         Heure_String = "0" & Heure.ToString()
                     Else
@@ -64,9 +65,10 @@ Public Class clsHeure
 
             Dim new_Minute_String As String = ""
             Select Case Minute
-                ' Only starting minutes 0 to 14 land here, and they borrow from the previous hour,
-                ' so "08:10" gives "07:45".
-                Case -20 To -1
+                ' Only starting minutes 0 to 7 land here, and they borrow from the previous hour,
+                ' so "08:05" gives "07:45". Starting minutes 8 to 14 fall to Case Else and keep
+                ' the full hour, so "08:10" gives "08:00".
+                Case -20 To -8
                     new_Minute_String = "45"
                     Heure -= 1
 
@@ -100,7 +102,7 @@ Public Class clsHeure
                 ' An hour above 23 is treated as midnight.
                 Case Is > 23
                     Heure_String = "0"
-                ' Borrowing from hour 00 gives -1, which wraps to 23, so "00:10" gives "23:45".
+                ' Borrowing from hour 00 gives -1, which wraps to 23, so "00:05" gives "23:45".
                 Case Is < 0
                     Heure_String = "23"
             End Select
@@ -138,9 +140,9 @@ Public Class clsHeure
                 Case 38 To 52
                     new_Minute_String = "45"
                 ' After adding 15 the minutes run from 15 to 74. From 53 up they carry to the next
-                ' hour, so "08:40" gives "09:00".
+                ' hour, so "08:40" gives "09:00" and "08:55" gives "09:15".
                 Case 53 To 75
-                    new_Minute_String = "00"
+                    new_Minute_String = If(Minute >= 68, "15", "00")
                     Heure += 1
                     If Heure.ToString().Length = 1 Then
                         Heure_String = "0" & Heure.ToString()
@@ -252,8 +254,9 @@ Public Class clsHeure
     End Function
     ''' <summary>
     ''' Returns the hours between two "HH:MM" times on tmp_Date, to two decimals. An end time from
-    ''' 00:00 to 04:00 inclusive is read as the next morning, so the start moves to the previous day
-    ''' and "22:00" to "02:00" gives 4.
+    ''' 00:00 to 04:00 inclusive that comes before the start is read as the next morning, so the
+    ''' start moves to the previous day and "22:00" to "02:00" gives 4, while "01:00" to "03:00"
+    ''' gives 2.
     ''' </summary>
     Public Shared Function getHour_byDifference(tmp_Heure_1 As String, tmp_Heure_2 As String, tmp_Date As DateTime) As Decimal
         'ex:  tmp_Heure_1 = "08:00"
@@ -264,12 +267,12 @@ Public Class clsHeure
         Dim tmp_Difference As Long
         Dim tmp_Heure_Period As DateTime
 
-        ' Without this return, the overnight branch would count 00:00 to 00:00 as 24 hours.
+        ' 00:00 to 00:00 counts as no hours.
         If tmp_Heure_1 = "00:00" And tmp_Heure_2 = "00:00" Then Return tmp_Heure
 
         ' This is a string comparison, so it orders times correctly only when they are zero-padded
         ' "HH:MM".
-        If tmp_Heure_2 >= "00:00" And tmp_Heure_2 <= "04:00" Then
+        If tmp_Heure_2 >= "00:00" And tmp_Heure_2 <= "04:00" And tmp_Heure_1 > tmp_Heure_2 Then
             tmp_Heure_Period = CType(tmp_Date.AddDays(-1).Date & " " & tmp_Heure_1, DateTime)
             tmp_Difference = DateDiff(DateInterval.Minute, tmp_Heure_Period, CDate(tmp_Date.Date & " " & tmp_Heure_2))
             tmp_Heure = clsMath.f_arrondir((tmp_Difference / 60), 2)

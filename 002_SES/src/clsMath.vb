@@ -8,19 +8,20 @@ Public Class clsMath
     Public Shared Function f_arrondir(ByVal tmp_chiffre As Decimal, ByVal tmp_nombre_decimal As Integer) As Decimal
         Dim tmp_KeepNumberOnly As Decimal
         Dim tmp_Chiffre_D As Decimal
-        Dim tmp_Chiffre_I As Integer
+        Dim tmp_Chiffre_I As Long
         Dim tmp_Decimal As Decimal
         Dim tmp_Decimal_I As Integer
 
         Select Case tmp_nombre_decimal
             Case 0
                 tmp_Chiffre_D = tmp_chiffre
-                ' Assigning a Decimal to an Integer rounds to the nearest whole number with ties
+                ' Assigning a Decimal to a Long rounds to the nearest whole number with ties
                 ' to even rather than truncating. The leftover digit can therefore be negative,
-                ' and only a leftover of +5 or more adds one.
+                ' and only a leftover of +5 or more adds one. Int keeps only its whole digit, so a
+                ' leftover of 4.9 stays 4.
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - CDec(tmp_Chiffre_I)) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 ' With 12.5 the whole part is 12 and the leftover 5, so the result is 13. With
                 ' 13.5 the whole part is 14 and the leftover -5, so it stays 14. At 2 places,
                 ' 4.3333 scales to 433.33, which gives 433 with leftover 3, so 4.33.
@@ -35,7 +36,7 @@ Public Class clsMath
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - CDec(tmp_Chiffre_I)) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 10
                 Else
@@ -43,13 +44,13 @@ Public Class clsMath
                 End If
                 Return tmp_KeepNumberOnly
             Case 2
-                ' The scaled value must fit in an Integer, so at 2 places any input beyond about
-                ' ±21,474,836.47 throws OverflowException.
+                ' The scaled value must fit in a Long, so at 2 places any input beyond about
+                ' ±92,233,720,368,547,758.07 throws OverflowException.
                 tmp_chiffre = tmp_chiffre * 100
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - CDec(tmp_Chiffre_I)) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 100
                 Else
@@ -61,7 +62,7 @@ Public Class clsMath
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - CDec(tmp_Chiffre_I)) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 1000
                 Else
@@ -73,7 +74,7 @@ Public Class clsMath
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - CDec(tmp_Chiffre_I)) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 10000
                 Else
@@ -85,7 +86,7 @@ Public Class clsMath
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - tmp_Chiffre_I) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 100000
                 Else
@@ -97,7 +98,7 @@ Public Class clsMath
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - tmp_Chiffre_I) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 1000000
                 Else
@@ -109,7 +110,7 @@ Public Class clsMath
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - tmp_Chiffre_I) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 10000000
                 Else
@@ -117,13 +118,13 @@ Public Class clsMath
                 End If
                 Return tmp_KeepNumberOnly
             ' Any other count, including a negative one, uses eight places. The scaled value then
-            ' overflows Integer above about 21.47.
+            ' overflows Long above about 92,233,720,368.
             Case Else
                 tmp_chiffre = tmp_chiffre * 100000000
                 tmp_Chiffre_D = tmp_chiffre
                 tmp_Chiffre_I = tmp_Chiffre_D 'Pour garder uniquement le chiffre
                 tmp_Decimal = (tmp_Chiffre_D - tmp_Chiffre_I) * 10
-                tmp_Decimal_I = tmp_Decimal 'Pour garder uniquement le chiffre
+                tmp_Decimal_I = Int(tmp_Decimal) 'Pour garder uniquement le chiffre
                 If tmp_Decimal_I >= 5 Then
                     tmp_KeepNumberOnly = (tmp_Chiffre_I + 1) / 100000000
                 Else

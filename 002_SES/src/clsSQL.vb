@@ -135,7 +135,8 @@ Public Class clsSQL
         ' The table name is the first word after the first "from" in the query, matched
         ' case-insensitively. Example: "SELECT * FROM dbo.Items WHERE ID = 1" gives "dbo.Items".
         ' The name must be followed by a space or end the query, and "from" must not appear
-        ' earlier in the text. This overload keeps the schema prefix.
+        ' earlier in the text. The schema prefix is then dropped, so "dbo.Items" is looked up as
+        ' "Items".
         Dim tmp_Index As Integer = tmp_Requete_Nom_Table.ToLower.IndexOf("from")
         tmp_Requete_Nom_Table = tmp_Requete_Nom_Table.Substring(tmp_Index + 4)
         tmp_Requete_Nom_Table = tmp_Requete_Nom_Table.TrimStart
@@ -144,6 +145,10 @@ Public Class clsSQL
             tmp_Requete_Nom_Table = tmp_Requete_Nom_Table.Substring(0, tmp_Index)
         End If
         tmp_Requete_Nom_Table = tmp_Requete_Nom_Table.Trim
+        tmp_Index = tmp_Requete_Nom_Table.IndexOf(".", 0)
+        If tmp_Index <> -1 Then
+            tmp_Requete_Nom_Table = tmp_Requete_Nom_Table.Substring(tmp_Index + 1)
+        End If
 
         ' Executer le store procedure sp_primarykeys
         Dim m_ds_PK As New DataSet
@@ -167,7 +172,7 @@ Public Class clsSQL
         Finally
 
             ' Si le sp_primarykeys a des données
-            If m_ds_PK.Tables("sp_primarykeys").Rows.Count <> 0 Then
+            If m_ds_PK.Tables("sp_primarykeys") IsNot Nothing AndAlso m_ds_PK.Tables("sp_primarykeys").Rows.Count <> 0 Then
 
                 ' Déclarer le tableau pour mettre les primary keys
                 Dim m_PK(0 To m_ds_PK.Tables("sp_primarykeys").Rows.Count - 1) As DataColumn
@@ -282,7 +287,7 @@ Public Class clsSQL
             Finally
 
                 ' Si le sp_primarykeys a des données
-                If m_ds_PK.Tables("sp_primarykeys").Rows.Count <> 0 Then
+                If m_ds_PK.Tables("sp_primarykeys") IsNot Nothing AndAlso m_ds_PK.Tables("sp_primarykeys").Rows.Count <> 0 Then
 
                     ' Déclarer le tableau pour mettre les primary keys
                     Dim m_PK(0 To m_ds_PK.Tables("sp_primarykeys").Rows.Count - 1) As DataColumn
@@ -483,6 +488,7 @@ Public Class clsSQL
             tmp_Command.Connection.Open()                                               ' On ouvre la connexion vers la database
             tmp_retour = Convert.ToInt32(tmp_Command.ExecuteScalar())                   ' Exécuter la requete
         Catch ex As Exception
+            tmp_Command.Connection.Close()                                              ' On ferme la connexion avant de réessayer
             tmp_Command.Connection.Open()                                               ' On ouvre la connexion vers la database
             tmp_retour = Convert.ToInt32(tmp_Command.ExecuteScalar())                   ' Exécuter la requete
         Finally
@@ -514,11 +520,13 @@ Public Class clsSQL
             tmp_Command.Connection.Open()                                               ' On ouvre la connexion vers la database
             tmp_Command.ExecuteNonQuery()                                               ' Exécuter la requete
         Catch ex As Exception
+            tmp_Command.Connection.Close()                                              ' On ferme la connexion avant de réessayer
             tmp_Command.Connection.Open()                                               ' On ouvre la connexion vers la database
             tmp_Command.ExecuteNonQuery()                                               ' Exécuter la requete
         Finally
             tmp_Command.Connection.Close()
             ' On ferme la connexion vers la database
+            tmp_Command.Dispose()
         End Try
 
         ' Retourner la valeur de retour
@@ -611,7 +619,7 @@ Public Class clsSQL
             Finally
 
                 ' Si le sp_primarykeys a des données
-                If m_ds_PK.Tables("sp_primarykeys").Rows.Count <> 0 Then
+                If m_ds_PK.Tables("sp_primarykeys") IsNot Nothing AndAlso m_ds_PK.Tables("sp_primarykeys").Rows.Count <> 0 Then
 
                     ' Déclarer le tableau pour mettre les primary keys
                     Dim m_PK(0 To m_ds_PK.Tables("sp_primarykeys").Rows.Count - 1) As DataColumn

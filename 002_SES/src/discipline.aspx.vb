@@ -78,8 +78,8 @@ Public Class discipline
         dataid2(0) = objDS.Tables("SousDiscipline").Columns("id")
         objDS.Tables("SousDiscipline").PrimaryKey = dataid2
 
-        'Relations
-        objDS.Relations.Add("Discipline_SousDiscipline", objDS.Tables("Discipline").Columns("id"), objDS.Tables("SousDiscipline").Columns("ref_Discipline_id"))
+        'Relations (sans contrainte : une sous-discipline active peut relever d'une discipline inactive)
+        objDS.Relations.Add("Discipline_SousDiscipline", objDS.Tables("Discipline").Columns("id"), objDS.Tables("SousDiscipline").Columns("ref_Discipline_id"), False)
 
         Session("DataSESDiscipline") = objDS
 

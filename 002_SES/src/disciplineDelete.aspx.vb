@@ -26,6 +26,9 @@ Public Class disciplineDelete
 
         Catch ex As Exception
             lblWarning.Text = "Un problème est survenu lors de la suppression."
+            lblWarning.Visible = True
+            ' A disabled Yes button tells btnYes_Click not to close the form.
+            btnYes.Enabled = False
         End Try
     End Sub
 
@@ -43,7 +46,7 @@ Public Class disciplineDelete
     Protected Sub btnYes_Click(sender As Object, e As EventArgs) Handles btnYes.Click
         Call Sauvegarder()
 
-        ScriptManager.RegisterClientScriptBlock(UpdatePanelMain, Me.GetType, "ButtonCloseClickScript", "<script type=""text/javascript"">closeFormTiny();</script>", False)
+        If btnYes.Enabled Then ScriptManager.RegisterClientScriptBlock(UpdatePanelMain, Me.GetType, "ButtonCloseClickScript", "<script type=""text/javascript"">closeFormTiny();</script>", False)
     End Sub
 
 End Class

@@ -44,7 +44,7 @@ Public Class paramGarledor
         Else
             ' This runs after sessionInfo, so the loaded record's ID and title replace the session
             ' text in the header label.
-            lblSES_Info.Text = oEntete.ID.ToString & " - " & oEntete.Titre
+            lblSES_Info.Text = oEntete.ID.ToString & " - " & Server.HtmlEncode(oEntete.Titre)
 
             lblID.Value = oEntete.ID.ToString
             lblProjID.Value = oEntete.ProjID.ToString
@@ -122,7 +122,8 @@ Public Class paramGarledor
         oEntete.PourcMajDepense = CDec(txtPourcMajDepense.Value)
         oEntete.PourcMajSousTraitant = CDec(txtPourcMajSousTraitant.Value)
 
-        SES.sqlEntete.saveData(oEntete, UserCYLAVEL.FullName)
+        ' saveData returns "" on success and its error message otherwise.
+        lblWarning.Text = SES.sqlEntete.saveData(oEntete, UserCYLAVEL.FullName)
     End Sub
 
     Public Sub Charger_Combo()
@@ -238,7 +239,6 @@ Public Class paramGarledor
                 lblID.Value = "0"
             End If
 
-            lblID.Value = "1"
             ViewState("ID") = CInt(lblID.Value)
 
             ' The lists must be bound before Charger sets SelectedValue; a value that is not among
@@ -266,6 +266,7 @@ Public Class paramGarledor
         If lblWarning.Text <> "" Then Exit Sub
 
         Sauvegarder()
+        If lblWarning.Text <> "" Then Exit Sub
 
         lblboxMessage.Text = "Enregisté avec succès!"
         pnlBoxMessage.Visible = True

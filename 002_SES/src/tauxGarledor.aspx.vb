@@ -72,7 +72,6 @@ Public Class tauxGarledor : Inherits clsPageCYLAVEL
             If lblID.Value.Trim = "" Then
                 lblID.Value = "0"
             End If
-            lblID.Value = "1"
             Charger(CInt(lblID.Value))
         End If
     End Sub

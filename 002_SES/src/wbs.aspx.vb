@@ -37,7 +37,6 @@ Public Class wbs
             If lblEnID.Value.Trim = "" Then
                 lblEnID.Value = "0"
             End If
-            lblEnID.Value = "0"
         End If
 
         ' Rebinds on every request, postbacks included, so the grid always shows freshly loaded

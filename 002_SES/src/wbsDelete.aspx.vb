@@ -38,6 +38,7 @@ Public Class wbsDelete
             SES.sqlWBS.deleteData(CInt(lblID.Value), UserCYLAVEL.FullName)
         Catch ex As Exception
             lblWarning.Text = "Un problème est survenu lors de la suppression."
+            btnYes.Enabled = False
         End Try
     End Sub
 

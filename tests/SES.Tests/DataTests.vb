@@ -63,6 +63,8 @@ Public Class DataTests
         sql.Fill_RO("SELECT id, nom_FR FROM WP.Discipline", ds, "D", clsSQL.Clef_Primaire.Verifier)
         Assert.Equal("id", ds.Tables("D").PrimaryKey.Single().ColumnName, ignoreCase:=True)
         Assert.Throws(Of SqlException)(Sub() sql.Fill_RO("SELECT nope FROM WP.Discipline", ds, "E"))
+        ' La reprise d'une lecture scalaire qui échoue rend l'erreur de la base.
+        Assert.Throws(Of SqlException)(Function() sql.Command_ExecuteReturn("SELECT count(nope) FROM WP.Discipline"))
         ' Command_Execute ne garde que le message dans une Exception simple.
         Dim ex = Assert.Throws(Of Exception)(Function() sql.Command_Execute("UPDATE WP.Nope SET x=1"))
         Assert.Contains("nope", ex.Message.ToLower())
@@ -84,6 +86,13 @@ Public Class DataTests
         Assert.Equal(12.5D, SES.sqlEntete.getPourcEscompte(1))
         entete.Titre = titre
         SES.sqlEntete.saveData(entete, "test")
+    End Sub
+
+    <Fact>
+    Public Sub Courriel_SkipsEmptyAddressesAndReportsAFailedSend()
+        Email.Courriel.Envoyer("127.0.0.1", "contact@entreprise.example", "developpement.bug@entreprise.example;", "Test - liste", "Corps")
+        ' Aucun serveur SMTP n'écoute à cette adresse : l'échec remonte à l'appelant.
+        Assert.ThrowsAny(Of Net.Mail.SmtpException)(Sub() Email.Courriel.Envoyer("127.0.0.2", "contact@entreprise.example", "developpement.bug@entreprise.example", "Test - échec", "Corps"))
     End Sub
 
 End Class

@@ -51,22 +51,32 @@ Public Class JobsTests
 
     <Fact>
     Public Sub ParamGarledor_SavesAndCancelReloads()
-        Dim client = SiteClient.SignIn("jtremblay", "paramGarledor.aspx")
+        Dim client = SiteClient.SignIn("jtremblay", "paramGarledor.aspx?id=2")
+        Assert.True(String.IsNullOrEmpty(client.FieldValue("txtTitre")))
+        client.GetPage("paramGarledor.aspx?id=1")
         Dim titre = client.FieldValue("txtTitre")
-        client.PostBack("txtTitre=Titre modifié", "txtPourcEscompte=7,5", "wdDateProposition=2025-06-30", "btnSave=Enregistrer")
+        client.PostBack("txtTitre=Titre < 2", "txtPourcEscompte=7,5", "wdDateProposition=2025-06-30", "btnSave=Enregistrer")
         Assert.Contains("Enregisté avec succès!", client.LastHtml)
-        client.GetPage("paramGarledor.aspx")
-        Assert.Equal("Titre modifié", client.FieldValue("txtTitre"))
+        client.GetPage("paramGarledor.aspx?id=1")
+        Assert.Equal("Titre < 2", client.FieldValue("txtTitre"))
+        Assert.Contains("1 - Titre &lt; 2", client.LastHtml)
         Assert.Equal("7.50", client.FieldValue("txtPourcEscompte"))
         Assert.Equal("2025-06-30", client.FieldValue("wdDateProposition"))
         client.PostBack("txtTitre=Jamais enregistré", "btnCancel=Annuler")
-        Assert.Equal("Titre modifié", client.FieldValue("txtTitre"))
+        Assert.Equal("Titre < 2", client.FieldValue("txtTitre"))
         client.PostBack("txtTitre=" & titre, "btnSave=Enregistrer")
+        ' Un code trop long pour la base : l'erreur s'affiche au lieu du succès.
+        client.PostBack("btnBoxClose=Fermer")
+        client.PostBack("txtCode=" & New String("X"c, 60), "btnSave=Enregistrer")
+        Assert.DoesNotContain("Enregisté avec succès!", client.LastHtml)
+        Assert.Contains("Erreur", client.LastHtml)
     End Sub
 
     <Fact>
     Public Sub TauxGarledor_AddsRefusesZeroRateAndDeletes()
-        Dim client = SiteClient.SignIn("jtremblay", "tauxGarledor.aspx")
+        Dim client = SiteClient.SignIn("jtremblay", "tauxGarledor.aspx?id=0")
+        Assert.Equal(0, Count(client.LastHtml, "gridDestination$sel"))
+        client.GetPage("tauxGarledor.aspx?id=1")
         Dim avant = Count(client.LastHtml, "gridDestination$sel")
         client.PostBack("gridTauxListe$sel=2", "btnAdd=Ajouter")
         Assert.Equal(avant + 1, Count(client.LastHtml, "gridDestination$sel"))
@@ -85,12 +95,18 @@ Public Class JobsTests
         client.PostBack("txtCode=", "txtNom=", "btnEnregistrer=Enregistrer")
         Assert.Contains("Vous devez entrer un code.", client.LastHtml)
         Assert.Contains("Vous devez entrer une description.", client.LastHtml)
+        ' Un code trop long pour la base : le dialogue reste ouvert avec son message.
+        client.PostBack("txtCode=" & New String("9"c, 60), "txtNom=Essai de WBS", "btnEnregistrer=Enregistrer")
+        Assert.Contains("Un problème est survenu", WebUtility.HtmlDecode(client.LastHtml))
+        Assert.DoesNotContain("closeFormTiny();</script>", client.LastHtml)
         client.PostBack("txtCode=7", "txtNom=Essai de WBS", "btnEnregistrer=Enregistrer")
         Assert.Contains("closeFormTiny();", client.LastHtml)
         Dim wbs = SES.sqlWBS.loadDataTable(0).Rows.Cast(Of DataRow).Single(Function(r) r("nom").ToString() = "Essai de WBS")
         Assert.Equal("3.7", wbs("codeWBS"))
         client.GetPage("QUASATOR/wbsEdit.aspx?enid=0&id=" & wbs("id").ToString() & "&parentid=4")
         client.PostBack("txtNom=WBS renommé", "btnEnregistrer=Enregistrer")
+        client.GetPage("wbs.aspx?id=1")
+        Assert.DoesNotContain("Ingénierie", WebUtility.HtmlDecode(client.LastHtml))
         client.GetPage("wbs.aspx")
         Assert.Contains("WBS renommé", WebUtility.HtmlDecode(client.LastHtml))
         client.GetPage("wbsDelete.aspx?enid=0&id=1")
@@ -130,11 +146,15 @@ Public Class JobsTests
         Dim client = SiteClient.SignIn("lroy", "discipline.aspx")
         Dim sql As New clsSQL("127.0.0.1", "SES", "SES_APP", "SES2026PWD")
         sql.Command_Execute("INSERT INTO WP.Discipline (id, nom_FR, actif) VALUES (99, N'Discipline ajoutée', 1)")
+        ' Une sous-discipline active sous une discipline inactive ne bloque pas la grille.
+        sql.Command_Execute("INSERT INTO WP.Discipline (id, nom_FR, actif) VALUES (98, N'Discipline inactive', 0)")
+        sql.Command_Execute("INSERT INTO WP.SousDiscipline (id, ref_Discipline_id, nom_FR, actif) VALUES (98, 98, N'Sous-discipline orpheline', 1)")
         Try
             client.PostBack("btnRefresh=Rafraîchir")
             Assert.Contains("Discipline ajoutée", WebUtility.HtmlDecode(client.LastHtml))
         Finally
-            sql.Command_Execute("DELETE FROM WP.Discipline WHERE id=99")
+            sql.Command_Execute("DELETE FROM WP.SousDiscipline WHERE id=98")
+            sql.Command_Execute("DELETE FROM WP.Discipline WHERE id IN (98, 99)")
         End Try
     End Sub
 

@@ -38,7 +38,10 @@ Public Class Courriel
             logCourrielToDatabase(adrSource, adrDestination, "", True, msgSujet, msgBody, "")
         Catch ex As Exception
             logCourrielToDatabase(adrSource, adrDestination, "", False, msgSujet, msgBody, ex.Message)
-
+            Throw
+        Finally
+            message.Dispose()
+            smtp.Dispose()
         End Try
 
     End Sub
@@ -81,7 +84,10 @@ Public Class Courriel
             logCourrielToDatabase(adrSource, adrDestination, adrCC, True, msgSujet, msgBody, "")
         Catch ex As Exception
             logCourrielToDatabase(adrSource, adrDestination, adrCC, False, msgSujet, msgBody, ex.Message)
-
+            Throw
+        Finally
+            message.Dispose()
+            smtp.Dispose()
         End Try
 
     End Sub
@@ -100,7 +106,7 @@ Public Class Courriel
             Else
                 str_courriel_copie = tmp_liste_courriel
             End If
-            listCourriel.Add(str_courriel_copie)
+            If str_courriel_copie.Trim <> "" Then listCourriel.Add(str_courriel_copie)
         Loop Until position = -1
         Return listCourriel
     End Function
@@ -108,7 +114,7 @@ Public Class Courriel
     Private Shared Sub logCourrielToDatabase(adresseSource As String, adresseDestination As String, adresseCC As String, msgEnvoyer As Boolean, msgSujet As String, msgBody As String, msgErreur As String)
         ' Journal de chaque envoi, réussi ou non, dans le catalogue SES (SES.SES_Courriel). Appelé
         ' entre autres par la page d'erreur : un échec du journal est noté dans ErrorLog.txt et
-        ' n'est jamais relancé, pour ne pas faire échouer l'envoi ni la page.
+        ' n'est jamais relancé ; l'échec de l'envoi, lui, est relancé à l'appelant après ce journal.
         Try
             Dim strSQL As String = "INSERT INTO SES.SES_Courriel "
             strSQL &= "(adresseSource, adresseDestination, adresseCC, msgEnvoyer, msgSujet, msgBody, msgErreur, CreatedDate) "

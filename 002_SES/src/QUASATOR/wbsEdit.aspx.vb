@@ -107,7 +107,8 @@ Public Class wbsEdit
 
         If Me.lblWarning.Text.Trim = "" Then
             Sauvegarder()
-            ScriptManager.RegisterClientScriptBlock(UpdatePanelMain, Me.GetType(), "ButtonCloseClickScript", "<script type=""text/javascript"">closeFormTiny();</script>", False)
+            ' A failed save leaves its message in lblWarning, and the dialog stays open.
+            If Me.lblWarning.Text = "" Then ScriptManager.RegisterClientScriptBlock(UpdatePanelMain, Me.GetType(), "ButtonCloseClickScript", "<script type=""text/javascript"">closeFormTiny();</script>", False)
         End If
     End Sub
 End Class

@@ -110,8 +110,8 @@ Public Class sqlEntete
             Return Nothing
         Finally
 
-            cmd.Dispose()
-            rw.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If rw IsNot Nothing Then rw.Dispose()
         End Try
 
     End Function
@@ -311,8 +311,8 @@ Public Class sqlEntete
             Return 0D
         Finally
 
-            cmd.Dispose()
-            rw.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If rw IsNot Nothing Then rw.Dispose()
         End Try
 
     End Function

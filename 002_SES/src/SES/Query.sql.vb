@@ -37,8 +37,8 @@ Public Class sqlQuery
             Return Nothing
         Finally
 
-            cmd.Dispose()
-            rw.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If rw IsNot Nothing Then rw.Dispose()
         End Try
     End Function
 
