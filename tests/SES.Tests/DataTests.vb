@@ -65,6 +65,7 @@ Public Class DataTests
         Assert.Throws(Of SqlException)(Sub() sql.Fill_RO("SELECT nope FROM WP.Discipline", ds, "E"))
         ' La reprise d'une lecture scalaire qui échoue rend l'erreur de la base.
         Assert.Throws(Of SqlException)(Function() sql.Command_ExecuteReturn("SELECT count(nope) FROM WP.Discipline"))
+        Assert.Throws(Of SqlException)(Function() sql.Command_Execute_Erreur("SES.nope"))
         ' Command_Execute ne garde que le message dans une Exception simple.
         Dim ex = Assert.Throws(Of Exception)(Function() sql.Command_Execute("UPDATE WP.Nope SET x=1"))
         Assert.Contains("nope", ex.Message.ToLower())
