@@ -24,19 +24,19 @@ Partial Public Class Site
     End Sub
     Sub setMenu()
         If Session("SESINFO") Is Nothing Then
-            Me.WebExplorerBar1.Groups(2).Visible = False
-            Me.WebExplorerBar1.Groups(3).Visible = False
-            Me.WebExplorerBar1.Groups(4).Visible = False
-            Me.WebExplorerBar1.Groups(5).Visible = False
-            Me.WebExplorerBar1.Groups(6).Visible = False
-            Me.WebExplorerBar1.Groups(7).Visible = False
+            Me.WebExplorerBar1.Groups(clsSessionSES.menuSES.Parametre).Visible = False
+            Me.WebExplorerBar1.Groups(clsSessionSES.menuSES.WBS).Visible = False
+            Me.WebExplorerBar1.Groups(clsSessionSES.menuSES.Taux).Visible = False
+            Me.WebExplorerBar1.Groups(clsSessionSES.menuSES.Heure).Visible = False
+            Me.WebExplorerBar1.Groups(clsSessionSES.menuSES.Rapport).Visible = False
+            Me.WebExplorerBar1.Groups(clsSessionSES.menuSES.Administrateur).Visible = False
         Else
             Dim menu As clsSessionSES = Session("SESINFO")
-            WebExplorerBar1.Groups(2).Visible = menu.isEnabledParametre
-            WebExplorerBar1.Groups(3).Visible = menu.isEnabledWBS
-            WebExplorerBar1.Groups(4).Visible = menu.isEnabledTaux
-            WebExplorerBar1.Groups(5).Visible = menu.isEnabledHeure
-            WebExplorerBar1.Groups(6).Visible = menu.isEnabledRapport
+            WebExplorerBar1.Groups(clsSessionSES.menuSES.Parametre).Visible = menu.isEnabledParametre
+            WebExplorerBar1.Groups(clsSessionSES.menuSES.WBS).Visible = menu.isEnabledWBS
+            WebExplorerBar1.Groups(clsSessionSES.menuSES.Taux).Visible = menu.isEnabledTaux
+            WebExplorerBar1.Groups(clsSessionSES.menuSES.Heure).Visible = menu.isEnabledHeure
+            WebExplorerBar1.Groups(clsSessionSES.menuSES.Rapport).Visible = menu.isEnabledRapport
             If menu.selectedMenu = clsSessionSES.menuSES.Rapport Or menu.selectedMenu = clsSessionSES.menuSES.Administrateur Then
                 WebExplorerBar1.Groups(menu.selectedMenu).Expanded = True
                 WebExplorerBar1.Groups(menu.selectedMenu).Selected = False
