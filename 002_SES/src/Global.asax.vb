@@ -12,7 +12,6 @@ Public Class Global_asax
         ' Se déclenche lorsque l'application est démarrée
         ' Serveur et identifiants (encodés par clsFonctions.f_Encode) viennent des appSettings du web.config.
         Dim strDbServer As String = ConfigurationManager.AppSettings("DbServer")
-        strDbServer = ConfigurationManager.AppSettings("DbServer")
         ' c_clsSQL points at the Dalrimex catalog and c_clsSQL_SES at the SES catalog; both use
         ' the same server and decoded credentials.
         c_clsSQL = New clsSQL(strDbServer, "Dalrimex", clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbUser")), clsFonctions.f_Decode(ConfigurationManager.AppSettings("DbPassword")))

@@ -335,12 +335,10 @@ Public Class clsHeure
         ''' </summary>
         Public Shared Function DecimalToHours(ByVal hourDecimal As Decimal) As String
 
-            Dim timeString As String = ""
-
             Dim hours As Integer = 0
             Dim minutes As Integer = 0
 
-            hours = CType(Int(hourDecimal), String)
+            hours = Int(hourDecimal)
 
             ' Multiplies the fraction by 60, rounded to a whole minute at two decimals on a /100
             ' scale. For 2.33 the fraction .33 times 0.6 is 0.198, which rounds to 0.20 and gives
@@ -353,15 +351,13 @@ Public Class clsHeure
         End Function
         Public Shared Function DecimalToHours_QuartHeure(ByVal hourDecimal As Decimal) As String
 
-            Dim timeString As String = ""
-
             Dim hours As Integer = 0
             Dim minutes As Integer = 0
 
             ' Snapping first keeps the minutes at 00, 15, 30 or 45, so 7.9 gives "08:00".
             hourDecimal = clsHeure.getQuartHeure_ToDecimal(hourDecimal)
 
-            hours = CType(Int(hourDecimal), String)
+            hours = Int(hourDecimal)
 
             minutes = CType(Math.Round(((((hourDecimal - Int(hourDecimal)) / 100) * 60)), 2) * 100, Integer)
 
@@ -371,14 +367,12 @@ Public Class clsHeure
         End Function
         Public Shared Function DecimalToHours_QuartHeure_ABG(ByVal hourDecimal As Decimal) As String
 
-            Dim timeString As String = ""
-
             Dim hours As Integer = 0
             Dim minutes As Integer = 0
 
             hourDecimal = clsHeure.getQuartHeure_ToDecimal(hourDecimal)
 
-            hours = CType(Int(hourDecimal), String)
+            hours = Int(hourDecimal)
 
             minutes = CType(Math.Round(((((hourDecimal - Int(hourDecimal)) / 100) * 60)), 2) * 100, Integer)
 

@@ -32,7 +32,6 @@ Public Class discipline
 
         objDS = Nothing
         objDS = New DataSet
-        Dim strWhere As String = ""
 
         str_Sql = "SELECT "
         str_Sql &= "id, "

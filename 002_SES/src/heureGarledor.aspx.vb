@@ -39,8 +39,6 @@ Public Class heureGarledor
         objDS = Nothing
         objDS = New DataSet
 
-        Dim workstring As String = ""
-
         ' Lecture des items
         strSQL = "SELECT "
         strSQL &= "DISTINCT "

@@ -44,8 +44,6 @@ Public Class heureModele
         objDS = Nothing
         objDS = New DataSet
 
-        Dim workstring As String = ""
-
         ' Lecture des items
         strSQL = "SELECT "
         strSQL &= "DISTINCT "

@@ -87,8 +87,6 @@ Public Class wbsEdit
         '-----------------------------------------
         'sauvegarde & fermeture du dialogue        '
         '-----------------------------------------  
-        Dim oldBudget As Decimal = 0
-        Dim newActivite As Decimal = 0
 
         Me.lblWarning.Text = ""
 
