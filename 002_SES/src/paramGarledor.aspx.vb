@@ -49,9 +49,8 @@ Public Class paramGarledor
             lblID.Value = oEntete.ID.ToString
             lblProjID.Value = oEntete.ProjID.ToString
 
-            ' Charger stores both keys in ViewState and Sauvegarder reads them back, so a save
-            ' only targets the right record after a load on this page. If they are missing, CInt
-            ' turns Nothing into 0.
+            ' Charger stores both keys in ViewState (a successful save keeps the ID) and Sauvegarder
+            ' reads them back. If they are missing, CInt turns Nothing into 0.
             ViewState("ID") = oEntete.ID
             ViewState("ProjID") = oEntete.ProjID
 
@@ -267,6 +266,8 @@ Public Class paramGarledor
 
         Sauvegarder()
         If lblWarning.Text <> "" Then Exit Sub
+        ' An insert wrote its new key into oEntete.ID: the next Save and Cancel take that header.
+        ViewState("ID") = oEntete.ID
 
         lblboxMessage.Text = "Enregisté avec succès!"
         pnlBoxMessage.Visible = True

@@ -20,7 +20,7 @@ Public Class DataTests
         End If
     End Sub
 
-    Private Shared Function SqlSES() As clsSQL
+    Friend Shared Function SqlSES() As clsSQL
         Return New clsSQL("127.0.0.1", "SES", "SES_APP", "SES2026PWD")
     End Function
 

@@ -70,6 +70,17 @@ Public Class JobsTests
         client.PostBack("txtCode=" & New String("X"c, 60), "btnSave=Enregistrer")
         Assert.DoesNotContain("Enregisté avec succès!", client.LastHtml)
         Assert.Contains("Erreur", client.LastHtml)
+        ' Depuis le menu, sans id : le premier Save insère un en-tête, le second le met à jour.
+        Dim sql = DataTests.SqlSES()
+        Dim nombre = sql.Command_ExecuteReturn("SELECT count(id) FROM SES.SES_Entete")
+        client.GetPage("paramGarledor.aspx")
+        client.PostBack("txtTitre=Nouveau SES", "wdDateProposition=2026-12-01", "wdCreationDate=2026-12-01", "txtCreationPar=Julie Tremblay", "btnSave=Enregistrer")
+        client.PostBack("btnBoxClose=Fermer")
+        client.PostBack("txtTitre=Nouveau SES corrigé", "btnSave=Enregistrer")
+        Assert.Contains("Enregisté avec succès!", client.LastHtml)
+        Assert.Equal(nombre + 1, sql.Command_ExecuteReturn("SELECT count(id) FROM SES.SES_Entete"))
+        Assert.Equal(sql.Command_ExecuteReturn("SELECT max(id) FROM SES.SES_Entete"),
+                     sql.Command_ExecuteReturn("SELECT id FROM SES.SES_Entete WHERE titre=@titre", New SqlClient.SqlParameter("@titre", "Nouveau SES corrigé")))
     End Sub
 
     <Fact>

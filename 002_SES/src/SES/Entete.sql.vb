@@ -185,7 +185,7 @@ Public Class sqlEntete
                 strSQL &= "@CreatedBy "
                 strSQL &= ") "
 
-                oEntete.ID = c_clsSQL_SES.Command_Execute(strSQL,
+                oEntete.ID = c_clsSQL_SES.Command_ExecuteReturn(strSQL,
                                           ParamSQL("@ref_proj_id", oEntete.ProjID),
                                           ParamSQL("@clientContact", oEntete.ClientContact),
                                           ParamSQL("@code", oEntete.Code),
